@@ -341,8 +341,8 @@ Partial Friend Class ProtectedLicenseProvider
     <LicenseProvider(GetType(ProtectedLicenseProvider))>
     Private Class LicenseValidator
 
-        Private Sub ValidateLicense()
-            LicenseManager.Validate(GetType(ProtectedLicenseProvider))
+        Friend Shared Sub ValidateLicense()
+            LicenseManager.Validate(GetType(LicenseValidator))
         End Sub
 
     End Class

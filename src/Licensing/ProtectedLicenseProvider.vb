@@ -91,15 +91,15 @@ Partial Class ProtectedLicenseProvider
             End If
 
 
-            ' Group 5 is likewise excused when ContainsDiskHash accepts it.
+            ' Group 5 is likewise excused when ContainsAdapterKey accepts it.
             If p.MatchPart5 AndAlso p.LicenseKey.Substring(20, 4) <> w.Substring(20, 4) _
-                    AndAlso Not ProtectedLicenseProvider.ContainsDiskHash(p.LicenseKey.Substring(20, 4)) Then
+                    AndAlso Not ProtectedLicenseProvider.ContainsAdapterKey(p.LicenseKey.Substring(20, 4)) Then
                 x += 1
             End If
 
             If p.LicenseKey.Substring(20, 4) = w.Substring(20, 4) Then
                 t = True
-            ElseIf ProtectedLicenseProvider.ContainsDiskHash(p.LicenseKey.Substring(20, 4)) Then
+            ElseIf ProtectedLicenseProvider.ContainsAdapterKey(p.LicenseKey.Substring(20, 4)) Then
                 t = True
             End If
 
@@ -210,10 +210,8 @@ Partial Class ProtectedLicenseProvider
 
             End If
 
-            ' Only e decides the result. AllowableMatches only chooses whether the next
-            ' fingerprint is tried. With AllowableMatches 0, e 2 and one mismatch on every
-            ' fingerprint, x ends at 1, and 2 - 1 >= 0 returns True.
-            If e - x < 0 Then
+            ' The last count x must stay within both AllowableMatches and e.
+            If p.AllowableMatches - x < 0 OrElse e - x < 0 Then
                 Return False
             End If
 

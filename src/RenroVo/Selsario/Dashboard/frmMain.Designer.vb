@@ -209,7 +209,7 @@ Partial Class frmMain
         Me.gcBadgeActivity.Anchor = CType(((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
             Or System.Windows.Forms.AnchorStyles.Left) _
             Or System.Windows.Forms.AnchorStyles.Right, System.Windows.Forms.AnchorStyles)
-        Me.gcBadgeActivity.DataMember = "ObservationLog"
+        Me.gcBadgeActivity.DataMember = "BadgeHours"
         Me.gcBadgeActivity.DataSource = Me.DsRenroVo
         Me.gcBadgeActivity.Location = New System.Drawing.Point(12, 169)
         Me.gcBadgeActivity.MainView = Me.GridView1
@@ -269,7 +269,7 @@ Partial Class frmMain
         Me.colStationAlias.AppearanceCell.TextOptions.HAlignment = DevExpress.Utils.HorzAlignment.Center
         Me.colStationAlias.AppearanceHeader.Options.UseTextOptions = True
         Me.colStationAlias.AppearanceHeader.TextOptions.HAlignment = DevExpress.Utils.HorzAlignment.Center
-        Me.colStationAlias.FieldName = "Code1"
+        Me.colStationAlias.FieldName = "StationAlias"
         Me.colStationAlias.MaxWidth = 200
         Me.colStationAlias.MinWidth = 200
         Me.colStationAlias.Name = "colStationAlias"

@@ -1,6 +1,6 @@
 Imports System.ComponentModel.Design
 Imports NorthernApex.Windows.Forms
-Imports NorthernApex.Logger
+Imports RenleTro.Logger
 Imports DevExpress.XtraPrinting
 Imports DevExpress.Utils
 Imports System.Management
@@ -63,7 +63,7 @@ Public Class frmMain
 
         mphDataset = New dsRenroVo()
         Me.gcBadgeActivity.DataSource = Me.mphDataset
-        Me.gcBadgeActivity.DataMember = "ObservationLog"
+        Me.gcBadgeActivity.DataMember = "BadgeHours"
 
         blnConnected = myDB.CheckSQLConnection(Global.DataAccessHelpers.ConnectionHelper.GetConnectionString())
         If blnConnected Then
@@ -243,7 +243,7 @@ Public Class frmMain
         Dim bOk As Boolean = False
 
         Using frm As New frmEnterPassword
-            If frm.ShowDialog() = Windows.Forms.DialogResult.OK _
+            If frm.ShowDialog() = System.Windows.Forms.DialogResult.OK _
             Then
                 If Utility.Security.EncryptStringSHA256(frm.Password) = EncryptedValidPassword _
                 Then

@@ -114,7 +114,7 @@ Public Class frmOptions
         btnTestConnectionString.Enabled = True
     End Sub
 
-    Private Sub chkUseSQLLogIn_CheckedChanged(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub chkUseSQLLogIn_CheckedChanged(ByVal sender As Object, ByVal e As EventArgs) Handles chkUseSQLLogIn.CheckedChanged
         pnlSQLLogIn.Enabled = chkUseSQLLogIn.Checked
         If chkUseSQLLogIn.Checked Then
             mValidator.AddNotBlank(txtSQLUserId, App.Configuration.RenroVoUser)
