@@ -210,8 +210,10 @@ Partial Class ProtectedLicenseProvider
 
             End If
 
-            ' The last count x must stay within both AllowableMatches and e.
-            If p.AllowableMatches - x < 0 OrElse e - x < 0 Then
+            ' Only e decides the result. AllowableMatches only chooses whether the next
+            ' fingerprint is tried. With AllowableMatches 0, e 2 and one mismatch on every
+            ' fingerprint, x ends at 1, and 2 - 1 >= 0 returns True.
+            If e - x < 0 Then
                 Return False
             End If
 
