@@ -4,11 +4,12 @@ Imports RenroVo.Selsario.Dashboard
 Public Class SettingsFileTests
 
     <Fact>
-    Public Sub FileThatFailsToLoadIsMovedAsideAndDefaultsAreUsed()
+    Public Sub FileThatFailsToLoadIsMovedAsideEvenOnTheSameDayAndDefaultsAreUsed()
         Dim settingsFile As String = CType(App.Configuration.Provider, ConfigurationFileConfigurationProvider(Of AppConfig)).ConfigurationFile
         Dim backup As String = settingsFile & "_" & Now.ToString("yyyyMMdd")
         Dim logFile As String = IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "RenroVo.log")
-        IO.File.Delete(backup)
+        ' A file that failed earlier the same day is already saved under the backup name.
+        IO.File.WriteAllText(backup, "earlier")
         IO.File.Delete(logFile)
         Const broken As String = "<configuration><AppConfig><add key=""RenroVoDataSource"" /></AppConfig></configuration>"
         IO.File.WriteAllText(settingsFile, broken)

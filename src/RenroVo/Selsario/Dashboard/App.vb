@@ -15,13 +15,13 @@ Public Class App
         Try
             Configuration.Initialize()
         Catch ex As Exception
-            ' The settings file that failed to load is moved aside as its name plus _yyyyMMdd. If
-            ' a backup from the same day already exists, File.Move throws out of this shared
-            ' constructor and App cannot be used.
+            ' The settings file that failed to load is moved aside as its name plus _yyyyMMdd,
+            ' replacing a backup from the same day.
             Dim settingsFile As String = CType(Configuration.Provider, ConfigurationFileConfigurationProvider(Of AppConfig)).ConfigurationFile
             ' ** Rename the file to save it for debugging purpose
             Dim backupFile As String = IO.Path.Combine(IO.Path.GetDirectoryName(settingsFile),
                                         String.Format("{0}_{1}", IO.Path.GetFileName(settingsFile), Now.ToString("yyyyMMdd")))
+            If IO.File.Exists(backupFile) Then IO.File.Delete(backupFile)
             IO.File.Move(settingsFile, backupFile)
 
             ' ** Re-create the file using default values

@@ -129,8 +129,10 @@ Public Class frmMain
 
         Catch ex As Exception
 
-            ' Any failure is only logged, so rows added before it stay in the tables.
+            ' Rows added before a failure stay in the tables, so the user is told the list is incomplete.
             AppLogger.LogMsg(LogLevel.Error, "CallRefreshAction {0}", ex.Message)
+            BigMessageBox.Show("Error: Unable to show all the records; the list may be incomplete." & _
+               ControlChars.NewLine & ex.Message)
 
         End Try
 
