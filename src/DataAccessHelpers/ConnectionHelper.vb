@@ -18,7 +18,6 @@ Module ConnectionHelper
     End Function
 
     Friend Function GetConnectionString() As String
-        Dim sql As New Data.SqlClient.SqlConnectionStringBuilder()
         Return BuildConnectionString(App.Configuration.RenroVoDataSource, App.Configuration.RenroVoInitialCatalog, App.Configuration.RenroVoIntegratedSecurity, App.Configuration.RenroVoUser, App.Configuration.RenroVoPassword)
     End Function
 

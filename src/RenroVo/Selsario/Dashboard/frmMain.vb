@@ -192,7 +192,6 @@ Public Class frmMain
                     ' overwrites it.
                     If mphBadgeHoursRow.TimeOut > mphBadgeHoursRow.TimeIn Then
                         Dim dts As TimeSpan
-                        dts = Nothing
                         dts = mphBadgeHoursRow.TimeOut.Subtract(mphBadgeHoursRow.TimeIn)
                         ' Whole minutes with Math.Round's default to-even rounding: 10:00:00 to
                         ' 10:45:40 is 45.67, giving 46, and 44.5 gives 44. A pair under 30 seconds

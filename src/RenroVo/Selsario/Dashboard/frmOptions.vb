@@ -285,16 +285,15 @@ Public Class frmOptions
     End Sub
 
     Private Sub TestConnection(ByVal connectionString As String)
-        Dim conString As String = connectionString
         Try
             Using con As New SqlConnection()
-                con.ConnectionString = conString
+                con.ConnectionString = connectionString
                 con.Open()
                 con.Close()
             End Using
             ' Recording the tested string here stops ValidateSettings from asking again for the
             ' same values.
-            mRenroVoDbConString = conString
+            mRenroVoDbConString = connectionString
             MessageBox.Show("", "", MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
         Catch ex As SqlException
             MessageBox.Show(ex.Message, "", MessageBoxButtons.OK, MessageBoxIcon.Hand)
